@@ -12,10 +12,8 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.esriSystem
 Imports System.Runtime.InteropServices
 
-<Guid("1654e5bf-6ee9-44e1-affa-b6313b45d2b3")> _
 <ComClass(BufferSelectedRoads.ClassId, BufferSelectedRoads.InterfaceId, BufferSelectedRoads.EventsId)> _
 <ProgId("GALTEREN.BufferSelectedRoads")> _
-<ClassInterface(ClassInterfaceType.None)> _
 Public NotInheritable Class BufferSelectedRoads
     Inherits BaseCommand
 
@@ -54,7 +52,7 @@ Public NotInheritable Class BufferSelectedRoads
 
 #Region "Class Constants"
     ''' <summary>
-    ''' Must match the Guid attribute on the class, because ComClass registers under this value.
+    ''' ComClass gives the class this GUID, and registration builds its key from it.
     ''' </summary>
     Public Const ClassId As String = "1654e5bf-6ee9-44e1-affa-b6313b45d2b3"
     Public Const InterfaceId As String = "dce5b09e-8692-408a-8b98-f2298203d8c5"

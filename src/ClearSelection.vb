@@ -9,16 +9,14 @@ Imports System.Diagnostics
 Imports ESRI.ArcGIS.Carto
 
 
-<Guid("2a96856f-042a-483c-a018-a6125a782cfd"), _
- ProgId("GALTEREN.ClearSelection")> _
+<ProgId("GALTEREN.ClearSelection")> _
 <ComClass(ClearSelection.ClassId, ClearSelection.InterfaceId, ClearSelection.EventsId)> _
 Public NotInheritable Class ClearSelection
     Inherits BaseCommand
 
 #Region "COM GUIDs"
     ''' <summary>
-    ''' This must stay equal to the Guid attribute on the class, since registration builds its key
-    ''' from registerType.GUID.
+    ''' ComClass gives the class this GUID, and registration builds its key from registerType.GUID.
     ''' </summary>
     Public Const ClassId As String = "2a96856f-042a-483c-a018-a6125a782cfd"
     Public Const InterfaceId As String = "4f2e8f70-5b44-4921-a58f-fd5a8564936c"
