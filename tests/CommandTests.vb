@@ -3,13 +3,7 @@ Imports NetTopologySuite.Geometries
 
 ''' <summary>The layer, selection and registration commands, clicked in the start's window.</summary>
 Public Class CommandTests
-    Implements IDisposable
-    Private ReadOnly folder As String = NewFolder()
-    Private ReadOnly host As ArcMap.ArcMap = OpenArcMap()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseAll()
-    End Sub
+    Inherits ArcMapTest
 
     <Fact>
     Public Sub AddParcelLayer_AddsAnUnselectableLayerAndZooms()

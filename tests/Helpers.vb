@@ -6,7 +6,9 @@ Imports NetTopologySuite.IO.Esri
 ''' Answers the real dialogs: each step acts on the next modal form that opens, as a user would.
 ''' </summary>
 Friend Module Dialogs
-    Sub Answer(ByVal ParamArray steps() As Action(Of Form))
+    ''' <summary>Returns the titles of the dialogs answered, as they are answered.</summary>
+    Function Answer(ByVal ParamArray steps() As Action(Of Form)) As List(Of String)
+        Dim titles As New List(Of String)
         Dim pending As New Queue(Of Action(Of Form))(steps)
         Dim answered As Form = Nothing
         Dim timer As New Timer() With {.Interval = 100}
@@ -16,10 +18,12 @@ Friend Module Dialogs
                 Dim newest = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
                 If newest Is Nothing OrElse newest Is answered Then Return
                 answered = newest
+                titles.Add(newest.Text)
                 newest.BeginInvoke(pending.Dequeue(), newest)
             End Sub
         timer.Start()
-    End Sub
+        Return titles
+    End Function
 
     ''' <summary>Types into the box that has the focus, then presses the button.</summary>
     Function Type(ByVal text As String, ByVal button As String) As Action(Of Form)
@@ -37,18 +41,42 @@ Friend Module Dialogs
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controls(c)))
     End Function
 
-    ''' <summary>Registers the commands and opens the start's window, with no layer set yet.</summary>
-    Function OpenArcMap() As ArcMap.ArcMap
+    Sub Click(ByVal host As ArcMap.ArcMap, ByVal caption As String)
+        host.Toolbar.Items.Cast(Of ToolStripItem)().First(Function(b) b.Text = caption).PerformClick()
+    End Sub
+
+    ''' <summary>Clicks a command, answering its dialogs; returns their titles.</summary>
+    Function ClickAnswering(ByVal host As ArcMap.ArcMap, ByVal caption As String, ByVal ParamArray steps() As Action(Of Form)) As List(Of String)
+        Dim titles = Answer(steps)
+        Click(host, caption)
+        Return titles
+    End Function
+
+    ''' <summary>Adds a layer through its command, choosing the file in the open dialog.</summary>
+    Sub AddLayer(ByVal host As ArcMap.ArcMap, ByVal caption As String, ByVal shapefile As String)
+        ClickAnswering(host, caption, Type(shapefile, "Open"))
+    End Sub
+End Module
+
+''' <summary>
+''' Registers the commands and opens the start's window for each test, with no layer set yet and a
+''' new folder for its shapefiles.
+''' </summary>
+Public MustInherit Class ArcMapTest
+    Implements IDisposable
+    Protected ReadOnly folder As String = NewFolder()
+    Protected ReadOnly host As ArcMap.ArcMap
+
+    Protected Sub New()
         ArcMap.ArcMap.Main({"/register"})
         AddParcelLayer.pLayerParcels = Nothing
         AddRoadLayer.pLayerRoads = Nothing
-        Dim host As New ArcMap.ArcMap()
+        host = New ArcMap.ArcMap()
         host.Show()
-        Return host
-    End Function
+    End Sub
 
     ''' <summary>Disposes every form left open, so that none is left for the finalizer.</summary>
-    Sub CloseAll()
+    Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             For Each owned In f.OwnedForms
                 owned.Dispose()
@@ -56,17 +84,7 @@ Friend Module Dialogs
             f.Dispose()
         Next
     End Sub
-
-    Sub Click(ByVal host As ArcMap.ArcMap, ByVal caption As String)
-        host.Toolbar.Items.Cast(Of ToolStripItem)().First(Function(b) b.Text = caption).PerformClick()
-    End Sub
-
-    ''' <summary>Adds a layer through its command, choosing the file in the open dialog.</summary>
-    Sub AddLayer(ByVal host As ArcMap.ArcMap, ByVal caption As String, ByVal shapefile As String)
-        Answer(Type(shapefile, "Open"))
-        Click(host, caption)
-    End Sub
-End Module
+End Class
 
 ''' <summary>Writes small shapefiles, in feet, into a new folder.</summary>
 Friend Module Shapes

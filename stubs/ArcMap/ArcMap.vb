@@ -55,6 +55,8 @@ Public Class ArcMap
 
     Private Sub Run(ByVal command As BaseCommand)
         command.OnClick()
+        ' Under Mono a dialog that ends ShowDialog by hiding itself leaves this window disabled.
+        Enabled = True
         ShowLayers()
     End Sub
 
