@@ -47,7 +47,7 @@ Namespace ADF.CATIDs
     ''' HKEY_CLASSES_ROOT\CLSID\{guid}, and add or remove the category under it.
     ''' </summary>
     Public NotInheritable Class MxCommands
-        Public Const CATID As String = "{13727a30-86e0-4712-9c57-15f3ccb3b203}"
+        Private Const CATID As String = "{13727a30-86e0-4712-9c57-15f3ccb3b203}"
 
         Public Shared Sub Register(ByVal regKey As String)
             Registry.SetValue(regKey & "\Implemented Categories\" & CATID, "", "")
