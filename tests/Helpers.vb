@@ -102,7 +102,7 @@ Friend Module Shapes
         Return Write(folder, "parcels", corners.Select(Function(c) CType(factory.ToGeometry(New Envelope(c.X, c.X + 100, c.Y, c.Y + 100)), Geometry)))
     End Function
 
-    ''' <summary>Straight roads from (x1, y) to (x2, y), one per pair of numbers, named P0, P1, ...</summary>
+    ''' <summary>Straight roads from (x1, y) to (x2, y), given as {x1, x2, y}, named P0, P1, ... as the parcels are</summary>
     Function Roads(ByVal folder As String, ByVal ParamArray lines()() As Double) As String
         Return Write(folder, "roads", lines.Select(Function(l) CType(factory.CreateLineString({New Coordinate(l(0), l(2)), New Coordinate(l(1), l(2))}), Geometry)))
     End Function

@@ -50,17 +50,21 @@ Namespace ADF.CATIDs
         Private Const CATID As String = "{13727a30-86e0-4712-9c57-15f3ccb3b203}"
 
         Public Shared Sub Register(ByVal regKey As String)
-            Registry.SetValue(regKey & "\Implemented Categories\" & CATID, "", "")
+            Registry.ClassesRoot.CreateSubKey(CategoryKey(regKey)).Close()
         End Sub
 
         Public Shared Sub Unregister(ByVal regKey As String)
-            Dim categories As RegistryKey = Registry.ClassesRoot.OpenSubKey(regKey.Substring(regKey.IndexOf("\") + 1) & "\Implemented Categories", True)
-            If categories IsNot Nothing Then categories.DeleteSubKey(CATID, False)
+            Registry.ClassesRoot.DeleteSubKey(CategoryKey(regKey), False)
         End Sub
 
         ''' <summary>True when the class with this key is in the category.</summary>
         Public Shared Function Holds(ByVal regKey As String) As Boolean
-            Return Registry.ClassesRoot.OpenSubKey(regKey.Substring(regKey.IndexOf("\") + 1) & "\Implemented Categories\" & CATID) IsNot Nothing
+            Return Registry.ClassesRoot.OpenSubKey(CategoryKey(regKey)) IsNot Nothing
+        End Function
+
+        ''' <summary>The category's key under the class's key, below HKEY_CLASSES_ROOT.</summary>
+        Private Shared Function CategoryKey(ByVal regKey As String) As String
+            Return regKey.Substring(regKey.IndexOf("\") + 1) & "\Implemented Categories\" & CATID
         End Function
     End Class
 End Namespace
