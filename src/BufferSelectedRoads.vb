@@ -222,38 +222,38 @@ Public NotInheritable Class BufferSelectedRoads
                     If ies.Count > 0 Then
                         ' The CSV sits beside the shapefile under the same base name, for example
                         ' "parcels.csv". Passing False overwrites any existing file.
-                        Dim sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(System.IO.Path.Combine(workspace, System.IO.Path.GetFileNameWithoutExtension(saveFile.FileName) & ".csv"), False)
-                        Dim strValue As String = ""
-                        ' The header row follows the checked order, which matches the field order
-                        ' of the output shapefile.
-                        For i = 0 To ies.Count - 1
-                            If (i = 0) Then
-                                strValue += CStr(ies.Item(i))
-                            Else
-                                strValue += "," & CStr(ies.Item(i))
-                            End If
-                        Next
-                        sw.WriteLine(strValue)
-                        sw.Flush()
-                        ' With no filter, every feature in the output shapefile is read. With
-                        ' recycling off, each row gets its own feature object.
-                        Dim ifCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = fClass.Search(Nothing, False)
-                        Dim pFeat As IFeature = ifCursor.NextFeature
-                        Dim strRecord As String = ""
-                        While Not pFeat Is Nothing
-                            strRecord = ""
+                        Using sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(System.IO.Path.Combine(workspace, System.IO.Path.GetFileNameWithoutExtension(saveFile.FileName) & ".csv"), False)
+                            Dim strValue As String = ""
+                            ' The header row follows the checked order, which matches the field order
+                            ' of the output shapefile.
                             For i = 0 To ies.Count - 1
                                 If (i = 0) Then
-                                    strRecord += CStr(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                    strValue += CStr(ies.Item(i))
                                 Else
-                                    strRecord += "," & CStr(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                    strValue += "," & CStr(ies.Item(i))
                                 End If
                             Next
-                            sw.WriteLine(strRecord)
+                            sw.WriteLine(strValue)
                             sw.Flush()
-                            pFeat = ifCursor.NextFeature
-                        End While
-                        sw.Close()
+                            ' With no filter, every feature in the output shapefile is read. With
+                            ' recycling off, each row gets its own feature object.
+                            Dim ifCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = fClass.Search(Nothing, False)
+                            Dim pFeat As IFeature = ifCursor.NextFeature
+                            Dim strRecord As String = ""
+                            While Not pFeat Is Nothing
+                                strRecord = ""
+                                For i = 0 To ies.Count - 1
+                                    If (i = 0) Then
+                                        strRecord += CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                    Else
+                                        strRecord += "," & CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                    End If
+                                Next
+                                sw.WriteLine(strRecord)
+                                sw.Flush()
+                                pFeat = ifCursor.NextFeature
+                            End While
+                        End Using
                     Else
                         MsgBox("No fields selected.  Skipping export.", MsgBoxStyle.Information, "Skipping Export")
                     End If
@@ -272,6 +272,9 @@ Public NotInheritable Class BufferSelectedRoads
                 ' The ".*" pattern also removes the sidecar files (.shx, .dbf, .prj and others)
                 ' that share the base name.
                 DeleteFilesFromDir(workspace, System.IO.Path.GetFileNameWithoutExtension(tempRoadFeatures) & ".*")
+                ' GetTempFileName also left an empty "<base name>.tmp" of each in the temp folder.
+                DeleteFilesFromDir(System.IO.Path.GetTempPath, System.IO.Path.GetFileNameWithoutExtension(tempLinearBuffer) & ".tmp")
+                DeleteFilesFromDir(System.IO.Path.GetTempPath, System.IO.Path.GetFileNameWithoutExtension(tempRoadFeatures) & ".tmp")
 
                 Dim pDoc As IMxDocument = CType(m_application.Document, IMxDocument)
                 ' Clears the selection on every layer in the map, including the parcel selection
@@ -331,6 +334,18 @@ Public NotInheritable Class BufferSelectedRoads
             fil.Delete()
         Next
     End Sub
+
+    ''' <summary>
+    ''' The value as a CSV field: empty when it is null, and quoted with its quotes doubled when it
+    ''' holds a comma, a quote or a line break.
+    ''' </summary>
+    Private Shared Function CsvValue(ByVal value As Object) As String
+        Dim text As String = If(IsDBNull(value), "", CStr(value))
+        If text.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & text.Replace("""", """""") & """"
+        End If
+        Return text
+    End Function
 
     ''' <summary>
     ''' Returns Nothing and shows a message when the directory or the .shp file does not exist. The

@@ -11,10 +11,16 @@ Public Class BufferSelectedRoadsTests
 
     ''' <summary>
     ''' Adds both layers: two roads 1000 ft long, 5000 ft apart, and parcels P0 within 0.05 miles
-    ''' (264 ft) of the first road, P1 across that edge, P2 far away and P3 beside the second road.
+    ''' (264 ft) of the first road, P1 across that edge, P2 far away, P3 beside the second road, and
+    ''' within the buffer again a fifth named "Doe, J" with no LOT.
     ''' </summary>
     Private Sub AddLayers()
-        AddLayer(host, "Add Parcel Layer", Parcels(folder, New Coordinate(100, 50), New Coordinate(500, 200), New Coordinate(100, 3000), New Coordinate(100, 5050)))
+        Dim path = Parcels(folder, New Coordinate(100, 50), New Coordinate(500, 200), New Coordinate(100, 3000), New Coordinate(100, 5050), New Coordinate(600, 50))
+        Dim features = Shapefile.ReadAllFeatures(path)
+        features(4).Attributes("NAME") = "Doe, J"
+        features(4).Attributes("LOT") = Nothing
+        Shapefile.WriteAllFeatures(features, path, FeetPrj)
+        AddLayer(host, "Add Parcel Layer", path)
         AddLayer(host, "Add Road Layer", Roads(folder, {0, 1000, 0}, {0, 1000, 5000}))
     End Sub
 
@@ -38,9 +44,9 @@ Public Class BufferSelectedRoadsTests
                End Sub,
                Press("Yes"))
         Click(host, Extract)
-        Assert.Equal({"P0"}, Shapefile.ReadAllFeatures(output).Select(Function(p) CStr(p.Attributes("NAME"))))
+        Assert.Equal({"P0", "Doe, J"}, Shapefile.ReadAllFeatures(output).Select(Function(p) CStr(p.Attributes("NAME"))))
         Assert.Equal({"FID", "NAME", "LOT"}, listed)
-        Assert.Equal({"NAME,LOT", "P0,1"}, IO.File.ReadAllLines(IO.Path.Combine(folder, "extracted.csv")))
+        Assert.Equal({"NAME,LOT", "P0,1", """Doe, J"","}, IO.File.ReadAllLines(IO.Path.Combine(folder, "extracted.csv")))
         Assert.Equal({"extracted", "parcels", "roads"}, IO.Directory.GetFiles(folder).Select(Function(f) IO.Path.GetFileNameWithoutExtension(f)).Distinct().OrderBy(Function(n) n))
         Assert.Equal(0, CType(AddRoadLayer.pLayerRoads, IFeatureSelection).SelectionSet.Count)
         Assert.Equal("extracted", host.FocusMap.Layer(2).Name)

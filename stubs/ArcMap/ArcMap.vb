@@ -108,7 +108,7 @@ Public Class ArcMap
         While feature IsNot Nothing
             Dim values As New List(Of String)
             For i = 0 To cursor.Fields.FieldCount - 1
-                If i <> 1 Then values.Add(cursor.Fields.Field(i).Name & "=" & CStr(feature.Value(i)))
+                If i <> 1 Then values.Add(cursor.Fields.Field(i).Name & "=" & Convert.ToString(feature.Value(i)))
             Next
             clbFeatures.Items.Add(String.Join(", ", values), layer.SelectionSet.Contains(CInt(feature.Value(0))))
             feature = cursor.NextFeature()

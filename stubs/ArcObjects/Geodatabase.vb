@@ -145,11 +145,11 @@ Namespace DataSourcesFile
             Return -1
         End Function
 
-        ''' <summary>The value of field Index of feature fid, as IFeature.Value gives it.</summary>
+        ''' <summary>The value of field Index of feature fid, as IFeature.Value gives it: DBNull where it is null.</summary>
         Friend Function Value(ByVal fid As Integer, ByVal Index As Integer) As Object
             If Index = 0 Then Return fid
             If Index = 1 Then Return Features(fid).Geometry
-            Return Features(fid).Attributes(DbfFields(Index - 2).Name)
+            Return If(Features(fid).Attributes(DbfFields(Index - 2).Name), DBNull.Value)
         End Function
     End Class
 
