@@ -57,7 +57,6 @@ Public Class ArcMap
         command.OnClick()
         ' Under Mono a dialog that ends ShowDialog by hiding itself leaves this window disabled.
         Enabled = True
-        ShowLayers()
     End Sub
 
     Public ReadOnly Property Document As Object Implements IApplication.Document

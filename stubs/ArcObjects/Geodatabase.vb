@@ -85,7 +85,7 @@ Namespace DataSourcesFile
     ''' </summary>
     Friend Class ShapefileFeatureClass
         Implements IFeatureClass, IFields
-        Friend AliasName As String
+        Public Property AliasName As String Implements IFeatureClass.AliasName
         Friend ReadOnly ShapeType As ShapeType
         Friend ReadOnly DbfFields As DbfField()
         Friend ReadOnly Projection As String
@@ -109,12 +109,6 @@ Namespace DataSourcesFile
                 writer.Write(Features)
             End Using
         End Sub
-
-        Private ReadOnly Property IFeatureClass_AliasName As String Implements IFeatureClass.AliasName
-            Get
-                Return AliasName
-            End Get
-        End Property
 
         Public ReadOnly Property Fields As IFields Implements IFeatureClass.Fields
             Get
