@@ -165,7 +165,7 @@ Public NotInheritable Class BufferSelectedRoads
                 pProgress.txtCurrentOperation.Text = "Buffering selected roads..."
                 Dim buffer1 As New Buffer
                 buffer1.in_features = tempRoadFeatures
-                Dim tempLinearBuffer As String = System.IO.Path.GetFileNameWithoutExtension(My.Computer.FileSystem.GetTempFileName.ToString) & ".shp"
+                Dim tempLinearBuffer As String = System.IO.Path.GetFileNameWithoutExtension(My.Computer.FileSystem.GetTempFileName) & ".shp"
                 Debug.Print(tempLinearBuffer)
                 buffer1.out_feature_class = tempLinearBuffer
                 ' Holds "<number> <unit>" as built by the options dialog, for example "2 Miles".
@@ -198,7 +198,7 @@ Public NotInheritable Class BufferSelectedRoads
                 copyFeatures2.in_features = fLayerParcels
                 ' Only the base name is passed. It is written into the workspace, so
                 ' "C:\out\parcels.shp" becomes "parcels" in "C:\out".
-                copyFeatures2.out_feature_class = System.IO.Path.GetFileNameWithoutExtension(saveFile.FileName).ToString
+                copyFeatures2.out_feature_class = System.IO.Path.GetFileNameWithoutExtension(saveFile.FileName)
                 gp.Execute(copyFeatures2, Nothing)
 
                 pProgress.Show()
@@ -285,7 +285,7 @@ Public NotInheritable Class BufferSelectedRoads
                 pProgress.txtCurrentOperation.Text = "Done!"
                 pProgress.Close()
 
-                Dim strResult As MsgBoxResult = MsgBox("Shapefile and CSV written to: " & System.IO.Path.GetDirectoryName(saveFile.FileName).ToString & ControlChars.NewLine & ControlChars.NewLine & "Add shapefile to map?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Add Shapefile to Map?")
+                Dim strResult As MsgBoxResult = MsgBox("Shapefile and CSV written to: " & System.IO.Path.GetDirectoryName(saveFile.FileName) & ControlChars.NewLine & ControlChars.NewLine & "Add shapefile to map?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Add Shapefile to Map?")
                 If (strResult = MsgBoxResult.Yes) Then
                     AddShapefileFromFile(pDoc.ActiveView, saveFile.FileName)
                 End If
