@@ -103,8 +103,7 @@ Public NotInheritable Class BufferSelectedRoads
     Public Overrides Sub OnClick()
         ' Both shared layer references must be set. Otherwise only a message is shown.
         If Not AddParcelLayer.pLayerParcels Is Nothing And Not AddRoadLayer.pLayerRoads Is Nothing Then
-            Dim fLayerRoads As IFeatureLayer2 = New FeatureLayerClass()
-            fLayerRoads = CType(AddRoadLayer.pLayerRoads, IFeatureLayer2)
+            Dim fLayerRoads As IFeatureLayer2 = CType(AddRoadLayer.pLayerRoads, IFeatureLayer2)
             Dim fSelectionRoads As IFeatureSelection = CType(fLayerRoads, IFeatureSelection)
             ' Without selected roads, the copy below would take every road in the layer, so
             ' nothing runs.
@@ -217,7 +216,6 @@ Public NotInheritable Class BufferSelectedRoads
                         End If
                     Next
                     fFields.ShowDialog()
-                    Dim strCSVExportField As String = ""
                     Dim ies As Windows.Forms.CheckedListBox.CheckedItemCollection = fFields.clbFields.CheckedItems
                     If ies.Count > 0 Then
                         ' The CSV sits beside the shapefile under the same base name, for example
