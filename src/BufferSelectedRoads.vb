@@ -216,19 +216,19 @@ Public NotInheritable Class BufferSelectedRoads
                         End If
                     Next
                     fFields.ShowDialog()
-                    Dim ies As Windows.Forms.CheckedListBox.CheckedItemCollection = fFields.clbFields.CheckedItems
-                    If ies.Count > 0 Then
+                    Dim checkedFields As Windows.Forms.CheckedListBox.CheckedItemCollection = fFields.clbFields.CheckedItems
+                    If checkedFields.Count > 0 Then
                         ' The CSV sits beside the shapefile under the same base name, for example
                         ' "parcels.csv". Passing False overwrites any existing file.
                         Using sw As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(System.IO.Path.Combine(workspace, System.IO.Path.GetFileNameWithoutExtension(saveFile.FileName) & ".csv"), False)
                             Dim strValue As String = ""
                             ' The header row follows the checked order, which matches the field order
                             ' of the output shapefile.
-                            For i = 0 To ies.Count - 1
+                            For i = 0 To checkedFields.Count - 1
                                 If (i = 0) Then
-                                    strValue += CStr(ies.Item(i))
+                                    strValue += CStr(checkedFields.Item(i))
                                 Else
-                                    strValue += "," & CStr(ies.Item(i))
+                                    strValue += "," & CStr(checkedFields.Item(i))
                                 End If
                             Next
                             sw.WriteLine(strValue)
@@ -240,11 +240,11 @@ Public NotInheritable Class BufferSelectedRoads
                             Dim strRecord As String = ""
                             While Not pFeat Is Nothing
                                 strRecord = ""
-                                For i = 0 To ies.Count - 1
+                                For i = 0 To checkedFields.Count - 1
                                     If (i = 0) Then
-                                        strRecord += CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                        strRecord += CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(checkedFields.Item(i)))))
                                     Else
-                                        strRecord += "," & CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(ies.Item(i)))))
+                                        strRecord += "," & CsvValue(pFeat.Value(ifCursor.Fields.FindField(CStr(checkedFields.Item(i)))))
                                     End If
                                 Next
                                 sw.WriteLine(strRecord)
