@@ -34,16 +34,15 @@ Public Class BufferSelectedRoadsTests
         AddLayers()
         SelectTheFirstRoad()
         Dim listed As String() = Nothing
-        Answer(Type("0.05", "Buffer"), Type(output, "Save"),
-               Sub(f)
-                   Dim fields = CType(f, FieldSelection).clbFields
-                   listed = fields.Items.Cast(Of String)().ToArray()
-                   fields.SetItemChecked(fields.Items.IndexOf("NAME"), True)
-                   fields.SetItemChecked(fields.Items.IndexOf("LOT"), True)
-                   Press("Export")(f)
-               End Sub,
-               Press("Yes"))
-        Click(host, Extract)
+        ClickAnswering(host, Extract, Type("0.05", "Buffer"), Type(output, "Save"),
+                       Sub(f)
+                           Dim fields = CType(f, FieldSelection).clbFields
+                           listed = fields.Items.Cast(Of String)().ToArray()
+                           fields.SetItemChecked(fields.Items.IndexOf("NAME"), True)
+                           fields.SetItemChecked(fields.Items.IndexOf("LOT"), True)
+                           Press("Export")(f)
+                       End Sub,
+                       Press("Yes"))
         Assert.Equal({"P0", "Doe, J"}, Shapefile.ReadAllFeatures(output).Select(Function(p) CStr(p.Attributes("NAME"))))
         Assert.Equal({"FID", "NAME", "LOT"}, listed)
         Assert.Equal({"NAME,LOT", "P0,1", """Doe, J"","}, IO.File.ReadAllLines(IO.Path.Combine(folder, "extracted.csv")))
